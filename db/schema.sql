@@ -1,0 +1,30 @@
+-- The tables of the inventory pages, with the reference rows they need.
+CREATE TABLE language (LangID INT PRIMARY KEY, LangName VARCHAR(50) NOT NULL, CurrencyFormat VARCHAR(20) NOT NULL, MaterialQtyFormat VARCHAR(20) NOT NULL);
+CREATE TABLE setting (SettingName VARCHAR(50) PRIMARY KEY, SettingValue VARCHAR(100) NOT NULL);
+CREATE TABLE inventory (InventoryID INT PRIMARY KEY, InventoryName VARCHAR(100) NOT NULL);
+CREATE TABLE staffrole (StaffRoleID INT PRIMARY KEY, RoleName VARCHAR(50) NOT NULL,
+  CanCreateDocument TINYINT NOT NULL DEFAULT 0, CanApproveDocument TINYINT NOT NULL DEFAULT 0, CanCancelDocument TINYINT NOT NULL DEFAULT 0);
+CREATE TABLE staffs (StaffID INT PRIMARY KEY, StaffFirstName VARCHAR(50) NOT NULL, StaffLastName VARCHAR(50) NOT NULL,
+  StaffRoleID INT NOT NULL, InventoryID INT NOT NULL);
+CREATE TABLE documenttype (DocumentTypeID INT PRIMARY KEY, DocumentTypeName VARCHAR(100) NOT NULL, DocumentTypeHeader VARCHAR(10) NOT NULL,
+  CanEditDocDetailOnlyAmount TINYINT NOT NULL DEFAULT 0);
+CREATE TABLE document (DocumentID INT AUTO_INCREMENT PRIMARY KEY, ShopID INT NOT NULL, DocumentTypeID INT NOT NULL,
+  DocumentNumber VARCHAR(30) NOT NULL DEFAULT '', DocumentStatus INT NOT NULL DEFAULT 0, DocumentDate DATE NOT NULL,
+  DocumentRefID INT NOT NULL DEFAULT 0, DocumentRefShopID INT NOT NULL DEFAULT 0, DocumentRefNumber VARCHAR(50) NOT NULL DEFAULT '',
+  DocumentNote VARCHAR(255) NOT NULL DEFAULT '', FromInventoryID INT NOT NULL DEFAULT 0, ToInventoryID INT NOT NULL DEFAULT 0,
+  InsertStaffID INT NOT NULL DEFAULT 0, InsertDate DATETIME NULL, UpdateStaffID INT NOT NULL DEFAULT 0, UpdateDate DATETIME NULL,
+  ApproveStaffID INT NOT NULL DEFAULT 0, ApproveDate DATE NULL, CancelStaffID INT NOT NULL DEFAULT 0, CancelDate DATETIME NULL,
+  CurrentAccessStaffID INT NOT NULL DEFAULT 0);
+CREATE TABLE unit (UnitID INT PRIMARY KEY, UnitName VARCHAR(50) NOT NULL);
+CREATE TABLE materials (MaterialID INT PRIMARY KEY, MaterialCode VARCHAR(20) NOT NULL UNIQUE, MaterialName VARCHAR(100) NOT NULL,
+  MaterialTaxType INT NOT NULL DEFAULT 0, AddAmount DECIMAL(18,4) NOT NULL DEFAULT 1);
+CREATE TABLE materialunit (MaterialID INT NOT NULL, UnitID INT NOT NULL, CostPrice DECIMAL(18,4) NOT NULL, IsDefault TINYINT NOT NULL DEFAULT 0,
+  PRIMARY KEY (MaterialID, UnitID));
+CREATE TABLE docdetail (DocDetailID INT AUTO_INCREMENT PRIMARY KEY, DocumentID INT NOT NULL, ShopID INT NOT NULL, MaterialID INT NOT NULL,
+  UnitID INT NOT NULL, Amount DECIMAL(18,4) NOT NULL, PricePerUnit DECIMAL(18,4) NOT NULL, DiscountAmount DECIMAL(18,4) NOT NULL DEFAULT 0,
+  DiscountPercent DECIMAL(18,4) NOT NULL DEFAULT 0, MaterialDiscount DECIMAL(18,4) NOT NULL DEFAULT 0, MaterialNetPrice DECIMAL(18,4) NOT NULL DEFAULT 0,
+  MaterialVAT DECIMAL(18,4) NOT NULL DEFAULT 0, MaterialVATType INT NOT NULL DEFAULT 0, KEY (DocumentID, ShopID));
+
+INSERT INTO language VALUES (1, 'ไทย', '#,##0.00', '#,##0.00'), (2, 'English', '#,##0.00', '#,##0.00');
+INSERT INTO setting VALUES ('VATPercent', '7');
+INSERT INTO documenttype VALUES (3, 'Transfer document', 'TR', 0), (25, 'Receive from transfer with cost', 'RTC', 0);

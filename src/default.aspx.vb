@@ -1,0 +1,11 @@
+' The home of the inventory pages: the menu and the link that opens the receive page with the staff member's parameters.
+Partial Public Class DefaultPage
+    Inherits Page
+
+    Protected WithEvents lnkReceive As HyperLink
+
+    Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+        lnkReceive.NavigateUrl = "ReceiveFromTransferWithCostDocument.aspx?LangID=" & Request.QueryString("LangID") & "&StaffID=" & Request.QueryString("StaffID") _
+            & "&StaffRoleID=" & Request.QueryString("StaffRoleID") & "&DocumentTypeID=25&TranferDocumentTypeID=3&InvenID=" & Request.QueryString("InvenID")
+    End Sub
+End Class
