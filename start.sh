@@ -31,7 +31,7 @@ MONO_IOMAP=all setsid fastcgi-mono-server4 /applications=/:"$root/src" /socket=t
   >"$run/fastcgi.log" 2>&1 </dev/null & echo $! >"$run/fastcgi.pid"
 cat >"$run/nginx.conf" <<NGINX
 daemon off;
-pid $run/nginx.run.pid;
+pid $run/nginx.pidfile;
 error_log $run/nginx-error.log;
 events {}
 http {

@@ -409,6 +409,7 @@ Partial Public Class Inventory_ReceiveFromTransferWithCostDocument
                     ElseIf objDocData.DocDetailList(ndx).DiscountPercent > 0 Then
                         tmpDiscount = objDocData.DocDetailList(ndx).DiscountPercent
                         Me.ddlDiscount.SelectedValue = 2
+                        nAddMode = True
 
                     End If
 
@@ -416,10 +417,8 @@ Partial Public Class Inventory_ReceiveFromTransferWithCostDocument
                     selRowEdit = -1
                     Me.hdfIndexList.Value = ndx
 
-                    Me.ddlDiscount.SelectedValue = 1
                 Else
 
-                    Me.ddlDiscount.SelectedValue = 1
                     If selRowEdit > -1 Then
                         If newRow = 0 Then
                             objRowList.Append("<tr class=""row1""" & tmpSpan & ">")
@@ -461,7 +460,6 @@ Partial Public Class Inventory_ReceiveFromTransferWithCostDocument
 
                         objRowList.Append("</tr>")
                     Else
-                        Me.ddlDiscount.SelectedValue = 1
 
                         If newRow = 0 Then
                             objNewRowList.Append("<tr class=""row1""" & tmpSpan & ">")

@@ -23,7 +23,7 @@ Namespace ClsWebInventory
     Public Class Documents
         ' The button is disabled once clicked, so that its postback is sent once.
         Public Shared Sub ClickOnceButton(ByVal page As Page, ByVal button As HtmlControls.HtmlControl)
-            button.Attributes("onclick") = "this.disabled=true;" & button.Attributes("onclick")
+            button.Attributes("onclick") = "this.disabled=true;"
         End Sub
 
         ' The names of the document statuses in a language (1 Thai, else English).
