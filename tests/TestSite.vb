@@ -62,7 +62,7 @@ Public Class Browser
             End Using
         End If
         Using response As HttpWebResponse = request.GetResponse(), reader As New IO.StreamReader(response.GetResponseStream(), System.Text.Encoding.UTF8)
-            Url = If(follow, response.ResponseUri.ToString(), response.Headers("Location"))
+            Url = New Uri(response.ResponseUri, If(follow, "", response.Headers("Location"))).ToString()
             Html = reader.ReadToEnd()
         End Using
         Return Me

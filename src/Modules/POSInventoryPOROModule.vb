@@ -116,7 +116,8 @@ Namespace POSInventoryPOROModule
             Return True
         End Function
 
-        ' A draft receive document in the receiving inventory with the lines of an approved transfer that no other document receives.
+        ' A draft receive document in the receiving inventory with the lines of an approved transfer that no other document receives,
+        ' each with its material's VAT type.
         Public Function NewRODocumentFromTransfer(ByVal documentTypeID As Integer, ByVal refDocumentID As Integer, ByVal refDocumentShopID As Integer, ByVal refDocumentStatus As Integer, ByVal toInventoryID As Integer, ByVal fromInvID As Integer, ByRef docData As Document_Data, ByRef resultText As String) As Boolean
             Dim transfer As Document_Data = Nothing
             If Not LoadDocumentDetail(refDocumentID, refDocumentShopID, False, 0, 0, transfer, resultText) Then Return False
@@ -132,8 +133,10 @@ Namespace POSInventoryPOROModule
                 "SELECT @p0, @p1, CONCAT(DocumentTypeHeader, DATE_FORMAT(NOW(), '%y%m'), '-', LPAD((SELECT COUNT(*) + 1 FROM document WHERE DocumentTypeID=@p1 AND ShopID=@p0), 4, '0')), 0, CURDATE(), @p2, @p3, @p4, @p5, @p0, @p6, NOW() FROM documenttype WHERE DocumentTypeID=@p1",
                 objCnn, toInventoryID, documentTypeID, refDocumentID, refDocumentShopID, transfer.DocumentNumber, fromInvID, staffID)
             docData = New Document_Data With {.DocumentID = objDB.List("SELECT LAST_INSERT_ID()", objCnn).Rows(0)(0), .DocumentShopID = toInventoryID}
+            Dim material As New List(Of ListMaterialDetail_Data)
             For Each line As DocDetail_Data In transfer.DocDetailList
-                SaveLine(docData, 0, line.MaterialID, line.UnitID, CalculateLine(line.Amount, line.PricePerUnit, 0, False, line.MaterialVATType))
+                Material_GetMaterialByCode(line.MaterialCode, docData, material, resultText)
+                SaveLine(docData, 0, line.MaterialID, line.UnitID, CalculateLine(line.Amount, line.PricePerUnit, 0, False, material(0).MaterialTaxType))
             Next
             Return LoadDocumentDetail(docData.DocumentID, docData.DocumentShopID, False, 0, 0, docData, resultText)
         End Function
