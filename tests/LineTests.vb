@@ -89,7 +89,7 @@ Public Class LineTests
         Using objCnn As MySqlConnection = Connection()
             Dim objInv As New POSInventoryPOROModule.POSInventoryPOROModule(New CDBUtil, objCnn, 2, 2, 2)
             Dim docData As New Document_Data, resultText As String = ""
-            objInv.NewRODocumentFromTransfer(25, NewApprovedTransfer(), 1, 2, 2, 1, docData, resultText)
+            Call New POSInventoryPOROModule.POSInventoryPOROModule(New CDBUtil, objCnn, 1, 2, 2).NewRODocumentFromTransfer(25, NewApprovedTransfer(), 1, 2, 2, 1, docData, resultText)
             Assert.False(objInv.AddDocDetailForRODocument(docData, 3, 1, 2, 120, 0, 0, 1, resultText))
             Assert.Equal("Only the lines of an issued document can be changed", resultText)
             objInv.SaveROFromTransferDocumentDataIntoDB(docData, Today, "", "", resultText)
