@@ -5,7 +5,6 @@ Partial Public Class DefaultPage
     Protected WithEvents lnkReceive As HyperLink
 
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
-        lnkReceive.NavigateUrl = "ReceiveFromTransferWithCostDocument.aspx?LangID=" & Request.QueryString("LangID") & "&StaffID=" & Request.QueryString("StaffID") _
-            & "&StaffRoleID=" & Request.QueryString("StaffRoleID") & "&DocumentTypeID=25&TranferDocumentTypeID=3&InvenID=" & Request.QueryString("InvenID")
+        lnkReceive.NavigateUrl = "ReceiveFromTransferWithCostDocument.aspx" & Request.Url.Query & "&DocumentTypeID=25&TranferDocumentTypeID=3"
     End Sub
 End Class
