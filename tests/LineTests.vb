@@ -32,11 +32,13 @@ Public Class LineTests
     End Sub
 
     <Fact>
-    Public Sub SaveMaterial_AddsTheLineAsTypedWithItsTotals()
+    Public Sub SaveMaterial_AddsTheLineAsTypedWithItsTotals_ItsEditRowKeepsThePercent()
         Dim browser As Browser = Browser.SignedIn().NewIssuedDocument().PostBack("txtCode", "txtCode", "M003").PostBack("ddlUnit", "ddlUnit", 1)
         browser.PostBack("btnSaveMaterial", "txtAmount", "4", "txtPricePerUnit", "2.50", "txtDiscount", "10", "ddlDiscount", 2, "ddlVAT", 2)
         Assert.Equal({"M003", "Paper cups", "4.00", "Piece", "2.50", "1.00", "V", "9.63"}, browser.Lines()(2).Skip(2).Take(8))
         Assert.Equal({"990.00", "1.00", "989.00", "49.63", "1,038.63"}, {"lbSubTotal", "lbDiscount", "lbNetPrice", "lbTotalVAT", "lbGrandTotal"}.Select(Function(id) browser.Text(id)))
+        browser.Open(browser.Link("M003"))
+        Assert.Equal({"10.00", "2", "9.63"}, {browser.Value("txtDiscount"), browser.Selected("ddlDiscount"), browser.Text("lbTotal")})
     End Sub
 
     <Fact>
