@@ -100,9 +100,6 @@ Public Class DocumentTests
     End Sub
 
     ' The rules under these jobs, through the module as the page calls it.
-    Private Function NewModule(ByVal objCnn As MySqlConnection) As POSInventoryPOROModule.POSInventoryPOROModule
-        Return New POSInventoryPOROModule.POSInventoryPOROModule(New CDBUtil, objCnn, 1, 2, 2)
-    End Function
 
     <Fact>
     Public Sub NewDocumentFromTransfer_RefusesANotApprovedOrReceivedTransferUntilItsDocumentIsCancelled()

@@ -69,7 +69,7 @@ Public Class LineTests
     <Fact>
     Public Sub LineTotal_DiscountAsAmountOrPercent_VATAddedForTypeTwoOnly()
         Using objCnn As MySqlConnection = Connection()
-            Dim objInv As New POSInventoryPOROModule.POSInventoryPOROModule(New CDBUtil, objCnn, 1, 2, 2)
+            Dim objInv = NewModule(objCnn)
             Assert.Equal(90D, objInv.CalculateMaterialTotalPrice(4, 25, 10, False, 0))
             Assert.Equal(90D, objInv.CalculateMaterialTotalPrice(4, 25, 10, True, 1))
             Assert.Equal(96.3D, objInv.CalculateMaterialTotalPrice(4, 25, 10, True, 2))
@@ -79,7 +79,7 @@ Public Class LineTests
     <Fact>
     Public Sub MaterialUnits_EachWithItsPriceAndTheDefault_NoneForMaterialZero()
         Using objCnn As MySqlConnection = Connection()
-            Dim objInv As New POSInventoryPOROModule.POSInventoryPOROModule(New CDBUtil, objCnn, 1, 2, 2)
+            Dim objInv = NewModule(objCnn)
             Dim units = objInv.GetMaterialUnitNameForAddUpdateDocDetail(New Document_Data, -1, 3, False, 2)
             Assert.Equal({"Piece 1.5 False", "Box 120 True"}, units.Select(Function(unit) unit.UnitLargeName & " " & CDec(unit.DefaultPrice).ToString("0.##") & " " & unit.IsDefault))
             Assert.Empty(objInv.GetMaterialUnitNameForAddUpdateDocDetail(New Document_Data, -1, 0, False, 2))
@@ -89,9 +89,9 @@ Public Class LineTests
     <Fact>
     Public Sub Lines_ChangeOnlyOnAnIssuedDocument_AndStoreTheUpdatingStaff()
         Using objCnn As MySqlConnection = Connection()
-            Dim objInv As New POSInventoryPOROModule.POSInventoryPOROModule(New CDBUtil, objCnn, 2, 2, 2)
+            Dim objInv = NewModule(objCnn, 2)
             Dim docData As New Document_Data, resultText As String = ""
-            Call New POSInventoryPOROModule.POSInventoryPOROModule(New CDBUtil, objCnn, 1, 2, 2).NewRODocumentFromTransfer(25, NewApprovedTransfer(), 1, 2, 2, 1, docData, resultText)
+            NewModule(objCnn).NewRODocumentFromTransfer(25, NewApprovedTransfer(), 1, 2, 2, 1, docData, resultText)
             Assert.False(objInv.AddDocDetailForRODocument(docData, 3, 1, 2, 120, 0, 0, 1, resultText))
             Assert.Equal("Only the lines of an issued document can be changed", resultText)
             objInv.SaveROFromTransferDocumentDataIntoDB(docData, Today, "", "", resultText)

@@ -122,6 +122,11 @@ Public Class Browser
 End Class
 
 Public Module Db
+    ' The module as the page makes it, for a staff member in inventory 2, in English.
+    Public Function NewModule(ByVal objCnn As MySqlConnection, Optional ByVal staffID As Integer = 1) As POSInventoryPOROModule.POSInventoryPOROModule
+        Return New POSInventoryPOROModule.POSInventoryPOROModule(New CDBUtil, objCnn, staffID, 2, 2)
+    End Function
+
     Public Function Connection() As MySqlConnection
         Dim objCnn As New MySqlConnection("server=127.0.0.1;port=3306;database=posinventory;uid=posweb;pwd=posweb;CharSet=utf8")
         objCnn.Open()

@@ -178,8 +178,8 @@ Namespace POSInventoryPOROModule
         End Function
 
         Public Function ListInventoryName(ByVal staffRoleID As Integer, ByVal documentTypeID As Integer, ByRef objTOList As List(Of ListInventory_Data), ByRef resultText As String) As Boolean
-            objTOList = (From row In objDB.List("SELECT InventoryID, InventoryName FROM inventory ORDER BY InventoryID", objCnn).Rows.Cast(Of DataRow)()
-                         Select New ListInventory_Data With {.InventoryID = row("InventoryID"), .InventoryName = row("InventoryName")}).ToList()
+            objTOList = (From shop In Shops.GetInventoryView(objDB, objCnn, inventoryID, staffRoleID)
+                         Select New ListInventory_Data With {.InventoryID = shop.ProductLevelID, .InventoryName = shop.ProductLevelName}).ToList()
             Return True
         End Function
 #End Region
