@@ -19,6 +19,8 @@ Public Class PageTests
         Dim thai As Browser = Browser.SignedIn(2, 1).Open("ReceiveFromTransferWithCostDocument.aspx?LangID=1&StaffID=2&StaffRoleID=2" & Browser.Params)
         Assert.Equal("สร้างเอกสาร", thai.Text("btnCreateDocument"))
         Assert.Equal("รวมทั้งสิ้น", thai.Text("lf5"))
+        Dim thaiMonths() As String = {"มกราคม", "กุมภาพันธ์", "มีนาคม", "เมษายน", "พฤษภาคม", "มิถุนายน", "กรกฎาคม", "สิงหาคม", "กันยายน", "ตุลาคม", "พฤศจิกายน", "ธันวาคม"}
+        Assert.Contains("<option selected=""selected"" value=""" & Now.Month & """>" & thaiMonths(Now.Month - 1) & "</option>", thai.Html)
         Dim english As Browser = Browser.SignedIn(2).Page("", 2)
         Assert.Equal({"Create document", "Search document", "Save", "Approve", "Cancel document", "Print"},
                      {"btnCreateDocument", "btnSeachDocument", "btnSave", "btnAppove", "btnCancelDocment", "btnPrint"}.Select(Function(id) english.Text(id)))

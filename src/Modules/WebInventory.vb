@@ -56,9 +56,11 @@ Namespace ClsWebInventory
                 Return Items(Enumerable.Range(Now.Year - count, 2 * count + 1), Function(value) value.ToString())
             End Function
 
+            ' The month names in a language (1 Thai, written here since Mono's th-TH culture has none, else English).
             Public Shared Function Month(ByVal langID As Integer) As List(Of DropDownListDate_Data)
-                Dim names As DateTimeFormatInfo = New CultureInfo(If(langID = 1, "th-TH", "en-US")).DateTimeFormat
-                Return Items(Enumerable.Range(1, 12), Function(value) names.GetMonthName(value))
+                Dim thaiNames() As String = {"มกราคม", "กุมภาพันธ์", "มีนาคม", "เมษายน", "พฤษภาคม", "มิถุนายน", "กรกฎาคม", "สิงหาคม", "กันยายน", "ตุลาคม", "พฤศจิกายน", "ธันวาคม"}
+                Dim names As DateTimeFormatInfo = New CultureInfo("en-US").DateTimeFormat
+                Return Items(Enumerable.Range(1, 12), Function(value) If(langID = 1, thaiNames(value - 1), names.GetMonthName(value)))
             End Function
 
             Public Shared Function Day(ByVal langID As Integer) As List(Of DropDownListDate_Data)
