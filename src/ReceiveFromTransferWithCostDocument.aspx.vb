@@ -66,7 +66,7 @@ Partial Public Class Inventory_ReceiveFromTransferWithCostDocument
                 Exit Sub
             End If
 
-            If Not Request.QueryString("StaffID") Is Nothing And IsNumeric(Request.QueryString("StaffID")) Then
+            If Not Request.QueryString("StaffID") Is Nothing And IsNumeric(Request.QueryString("StaffID")) And Request.QueryString("StaffID") = User.Identity.Name Then
                 staffID = Request.QueryString("StaffID")
             Else
                 Response.Redirect("../logout.aspx")
@@ -431,11 +431,11 @@ Partial Public Class Inventory_ReceiveFromTransferWithCostDocument
                         objRowList.Append("<td style=""text-align:center;"">" & ndx + 1 & "</td>")
                         objRowList.Append("<td style=""text-align:center;""><input type=""checkbox"" id=""cb" & ndx & """ class=""chks_12"" name=""chk"" value=""" & objDocData.DocDetailList(ndx).DocDetailID & """></td>")
                         If objDocData.DocumentStatus = DocumentStatusType.Issued And canModifyOnlyPrice = False Then
-                            objRowList.Append("<td style=""text-align:left;""><a href=""ReceiveFromTransferWithCostDocument.aspx?Action=3&ModeEdit=1&DocDetailID=" & objDocData.DocDetailList(ndx).DocDetailID & "&DocumentID=" & Me.hdfDocumentID.Value & "&DocumentShopID=" & Me.hdfDocumentShopID.Value & pms_url & """>" & objDocData.DocDetailList(ndx).MaterialCode & "</a></td>")
+                            objRowList.Append("<td style=""text-align:left;""><a href=""ReceiveFromTransferWithCostDocument.aspx?Action=3&ModeEdit=1&DocDetailID=" & objDocData.DocDetailList(ndx).DocDetailID & "&DocumentID=" & Me.hdfDocumentID.Value & "&DocumentShopID=" & Me.hdfDocumentShopID.Value & pms_url & """>" & HttpUtility.HtmlEncode(objDocData.DocDetailList(ndx).MaterialCode) & "</a></td>")
                         Else
-                            objRowList.Append("<td style=""text-align:left;"">" & objDocData.DocDetailList(ndx).MaterialCode & "</td>")
+                            objRowList.Append("<td style=""text-align:left;"">" & HttpUtility.HtmlEncode(objDocData.DocDetailList(ndx).MaterialCode) & "</td>")
                         End If
-                        objRowList.Append(" <td style=""text-align:left;"">" & objDocData.DocDetailList(ndx).MaterialName & "</td>")
+                        objRowList.Append(" <td style=""text-align:left;"">" & HttpUtility.HtmlEncode(objDocData.DocDetailList(ndx).MaterialName) & "</td>")
                         objRowList.Append("<td style=""text-align:center;"">" & objDocData.DocDetailList(ndx).Amount.ToString(formatObject.MaterialQtyFormat, InvC) & "</td>")
                         objRowList.Append("<td style=""text-align:left;"">" & objDocData.DocDetailList(ndx).UnitName & "</td>")
                         objRowList.Append("<td style=""text-align:right;"">" & objDocData.DocDetailList(ndx).PricePerUnit.ToString(formatObject.CurrencyFormat, InvC) & "</td>")
@@ -471,11 +471,11 @@ Partial Public Class Inventory_ReceiveFromTransferWithCostDocument
                         objNewRowList.Append("<td style=""text-align:center;"">" & ndx + 1 & "</td>")
                         objNewRowList.Append("<td style=""text-align:center;""><input type=""checkbox"" id=""cb" & ndx & """ class=""chks_12"" name=""chk"" value=""" & objDocData.DocDetailList(ndx).DocDetailID & """></td>")
                         If objDocData.DocumentStatus = DocumentStatusType.Issued And canModifyOnlyPrice = False Then
-                            objNewRowList.Append("<td style=""text-align:left;""><a href=""ReceiveFromTransferWithCostDocument.aspx?Action=3&ModeEdit=1&DocDetailID=" & objDocData.DocDetailList(ndx).DocDetailID & "&DocumentID=" & Me.hdfDocumentID.Value & "&DocumentShopID=" & Me.hdfDocumentShopID.Value & pms_url & """>" & objDocData.DocDetailList(ndx).MaterialCode & "</a></td>")
+                            objNewRowList.Append("<td style=""text-align:left;""><a href=""ReceiveFromTransferWithCostDocument.aspx?Action=3&ModeEdit=1&DocDetailID=" & objDocData.DocDetailList(ndx).DocDetailID & "&DocumentID=" & Me.hdfDocumentID.Value & "&DocumentShopID=" & Me.hdfDocumentShopID.Value & pms_url & """>" & HttpUtility.HtmlEncode(objDocData.DocDetailList(ndx).MaterialCode) & "</a></td>")
                         Else
-                            objNewRowList.Append("<td style=""text-align:left;"">" & objDocData.DocDetailList(ndx).MaterialCode & "</td>")
+                            objNewRowList.Append("<td style=""text-align:left;"">" & HttpUtility.HtmlEncode(objDocData.DocDetailList(ndx).MaterialCode) & "</td>")
                         End If
-                        objNewRowList.Append(" <td style=""text-align:left;"">" & objDocData.DocDetailList(ndx).MaterialName & "</td>")
+                        objNewRowList.Append(" <td style=""text-align:left;"">" & HttpUtility.HtmlEncode(objDocData.DocDetailList(ndx).MaterialName) & "</td>")
                         objNewRowList.Append("<td style=""text-align:center;"">" & objDocData.DocDetailList(ndx).Amount.ToString(formatObject.MaterialQtyFormat, InvC) & "</td>")
                         objNewRowList.Append("<td style=""text-align:left;"">" & objDocData.DocDetailList(ndx).UnitName & "</td>")
                         objNewRowList.Append("<td style=""text-align:right;"">" & objDocData.DocDetailList(ndx).PricePerUnit.ToString(formatObject.CurrencyFormat, InvC) & "</td>")
@@ -510,7 +510,7 @@ Partial Public Class Inventory_ReceiveFromTransferWithCostDocument
 
 
         If objDocData.DocumentStatus >= 1 Then 'Document Issue/approve/Owner Logistic/Postreceive/closed
-            Me.lbSubTotal.Text = objDocData.DocSummary.SubTotal.ToString(formatObject.MaterialQtyFormat, InvC)
+            Me.lbSubTotal.Text = objDocData.DocSummary.SubTotal.ToString(formatObject.CurrencyFormat, InvC)
             Me.lbDiscount.Text = objDocData.DocSummary.Discount.ToString(formatObject.CurrencyFormat, InvC)
             Me.lbNetPrice.Text = objDocData.DocSummary.NetPrice.ToString(formatObject.CurrencyFormat, InvC)
             Me.lbTotalVAT.Text = objDocData.DocSummary.TotalVAT.ToString(formatObject.CurrencyFormat, InvC)
@@ -557,7 +557,7 @@ Partial Public Class Inventory_ReceiveFromTransferWithCostDocument
                 Me.txtCode.Text = tmpMaterialCode
                 Me.txtAmount.Text = tmpMaterialAmount.ToString(formatObject.MaterialQtyFormat, InvC)
 
-                Me.lbMaterialName.Text = materialSelCode(0).MaterialName
+                Me.lbMaterialName.Text = HttpUtility.HtmlEncode(materialSelCode(0).MaterialName)
                 Me.lbMaterialName.ForeColor = System.Drawing.Color.Black
                 Me.txtDiscount.Text = tmpDiscount.ToString(formatObject.CurrencyFormat, InvC)
                 UnitName(docData, FocusControl.Price, SelDocDetailID, materialSelCode(0).MaterialID, tmpMaterialUnitID, Request.QueryString("DocumentShopID"))
@@ -614,7 +614,7 @@ Partial Public Class Inventory_ReceiveFromTransferWithCostDocument
                     Me.btnSaveMaterial.Disabled = False
                     Me.txtCode.Text = Request.QueryString("MaterialCode")
 
-                    Me.lbMaterialName.Text = materialSelCode(0).MaterialName
+                    Me.lbMaterialName.Text = HttpUtility.HtmlEncode(materialSelCode(0).MaterialName)
                     Me.lbMaterialName.ForeColor = System.Drawing.Color.Black
                     Me.txtAmount.Text = materialSelCode(0).AddAmount.ToString(formatObject.MaterialQtyFormat, InvC)
 
@@ -991,7 +991,7 @@ Partial Public Class Inventory_ReceiveFromTransferWithCostDocument
                 If findMaterial.Count > 0 Then
                     Me.btnSaveMaterial.Disabled = False
 
-                    Me.lbMaterialName.Text = findMaterial(0).MaterialName
+                    Me.lbMaterialName.Text = HttpUtility.HtmlEncode(findMaterial(0).MaterialName)
                     Me.lbMaterialName.ForeColor = System.Drawing.Color.Black
                     Me.txtAmount.Text = findMaterial(0).AddAmount.ToString(formatObject.MaterialQtyFormat, InvC)
 
@@ -1082,7 +1082,7 @@ Partial Public Class Inventory_ReceiveFromTransferWithCostDocument
 
                     Me.btnSaveMaterial.Disabled = False
 
-                    Me.lbMaterialName.Text = findMaterial(0).MaterialName
+                    Me.lbMaterialName.Text = HttpUtility.HtmlEncode(findMaterial(0).MaterialName)
                     Me.lbMaterialName.ForeColor = System.Drawing.Color.Black
                     Me.txtAmount.Text = tmpAmount.ToString(formatObject.MaterialQtyFormat, InvC)
                     Me.txtDiscount.Text = Zero.ToString(formatObject.CurrencyFormat, InvC)
@@ -1159,13 +1159,11 @@ Partial Public Class Inventory_ReceiveFromTransferWithCostDocument
                 AddMaterialInDocDetial = True
             Else
                 'RedirectPage
-                ClientScript.RegisterStartupScript(Me.GetType(), "myalert", "alert('" & resultText & "');", True)
-                Response.Redirect("../default.aspx?a=1&LangID=" & langID & "&StaffID=" & staffID & "&StaffRoleID=" & staffRoleID & "&InvenID=" & Request.QueryString("InvenID"))
+                ClientScript.RegisterStartupScript(Me.GetType(), "myalert", "alert('" & resultText & "');window.location='../default.aspx?a=1&LangID=" & langID & "&StaffID=" & staffID & "&StaffRoleID=" & staffRoleID & "&InvenID=" & Request.QueryString("InvenID") & "';", True)
                 AddMaterialInDocDetial = False
             End If
         Else
-            ClientScript.RegisterStartupScript(Me.GetType(), "myalert", "alert('" & resultText & "');", True)
-            Response.Redirect("../default.aspx?a=1&LangID=" & langID & "&StaffID=" & staffID & "&StaffRoleID=" & staffRoleID & "&InvenID=" & Request.QueryString("InvenID"))
+            ClientScript.RegisterStartupScript(Me.GetType(), "myalert", "alert('" & resultText & "');window.location='../default.aspx?a=1&LangID=" & langID & "&StaffID=" & staffID & "&StaffRoleID=" & staffRoleID & "&InvenID=" & Request.QueryString("InvenID") & "';", True)
             AddMaterialInDocDetial = False
         End If
     End Function
@@ -1320,6 +1318,10 @@ Partial Public Class Inventory_ReceiveFromTransferWithCostDocument
     Protected Sub btnSave_ServerClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnSave.ServerClick
         'Process Save Document here
         Dim msgAlert As String = ""
+        If Me.RdoDocs_DdlDay.SelectedValue > Date.DaysInMonth(Me.RdoDocs_DdlYear.SelectedValue, Me.RdoDocs_DdlMonth.SelectedValue) Then
+            Me.msgResponse.Text = "The date " & Me.RdoDocs_DdlDay.SelectedValue & "/" & Me.RdoDocs_DdlMonth.SelectedValue & "/" & Me.RdoDocs_DdlYear.SelectedValue & " does not exist"
+            Exit Sub
+        End If
         Dim documentDate As New Date(Me.RdoDocs_DdlYear.SelectedValue, Me.RdoDocs_DdlMonth.SelectedValue, Me.RdoDocs_DdlDay.SelectedValue)
         Dim documentID As Integer = 0
         Dim documentShopID As Integer = 0
@@ -1454,7 +1456,7 @@ Partial Public Class Inventory_ReceiveFromTransferWithCostDocument
 
             End If
         Catch ex As Exception
-
+            Me.msgResponse.Text = ex.Message
         End Try
 
 
@@ -1561,7 +1563,7 @@ Partial Public Class Inventory_ReceiveFromTransferWithCostDocument
 
     Protected Sub btnSearchMaterial_ServerClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnSearchMaterial.ServerClick
         Dim strJSAccept As String = ""
-        strJSAccept = "window.open('SearchMaterials.aspx?Action=" & Request.QueryString("Action") & "&RequestFormID=ReceiveFromTransferWithCostDocument&DocumentID=" & hdfDocumentID.Value & "&DocumentShopID=" & hdfDocumentShopID.Value & pms_url & "','_blank','location=1,status=1,scrollbars=1,width=980,height=600')"
+        strJSAccept = "window.open('SearchMaterials.aspx?Action=" & HttpUtility.UrlEncode(Request.QueryString("Action")) & "&RequestFormID=ReceiveFromTransferWithCostDocument&DocumentID=" & hdfDocumentID.Value & "&DocumentShopID=" & hdfDocumentShopID.Value & pms_url & "','_blank','location=1,status=1,scrollbars=1,width=980,height=600')"
         Page.ClientScript.RegisterStartupScript(Me.GetType(), "KEY", strJSAccept, True)
 
     End Sub

@@ -41,7 +41,10 @@ Public Class DocumentTests
     <Fact>
     Public Sub Save_StoresDateInvoiceAndNoteAndIssuesTheDraft()
         Dim yesterday As Date = Today.AddDays(-1)
-        Dim browser As Browser = Browser.SignedIn().NewDocument(NewApprovedTransfer()).PostBack("btnSave",
+        Dim browser As Browser = Browser.SignedIn().NewDocument(NewApprovedTransfer())
+        Assert.Equal("The date 31/2/" & Today.Year & " does not exist", browser.PostBack("btnSave", "RdoDocs_DdlDay", 31, "RdoDocs_DdlMonth", 2).Text("msgResponse"))
+        Assert.Equal("Draft", browser.Text("lbDocumentStatus"))
+        browser.PostBack("btnSave",
             "RdoDocs_DdlDay", yesterday.Day, "RdoDocs_DdlMonth", yesterday.Month, "RdoDocs_DdlYear", yesterday.Year, "txtInvoice", "INV-1", "txtNote", "by truck")
         Assert.Equal("Issued", browser.Text("lbDocumentStatus"))
         Assert.Equal({"INV-1", "by truck"}, {browser.Value("txtInvoice"), browser.Value("txtNote")})

@@ -13,6 +13,14 @@ Public Class LineTests
         Assert.Equal("No Data", browser.Text("lbMaterialName"))
         Assert.Contains("id=""lbMaterialName"" style=""color:Red;""", browser.Html)
         Assert.True(browser.IsDisabled("btnSaveMaterial"))
+
+        ' A material's name is shown as text, in the edit row and in its line.
+        Using objCnn As MySqlConnection = Connection()
+            Call New CDBUtil().sqlExecute("INSERT IGNORE INTO materials VALUES (4, 'M004', 'Cups <12 oz>', 0, 1)", objCnn)
+            Call New CDBUtil().sqlExecute("INSERT IGNORE INTO materialunit VALUES (4, 1, 2, 1)", objCnn)
+        End Using
+        Assert.Equal("Cups <12 oz>", browser.PostBack("txtCode", "txtCode", "M004").Text("lbMaterialName"))
+        Assert.Equal("Cups &lt;12 oz&gt;", browser.PostBack("btnSaveMaterial").Lines()(2)(3))
     End Sub
 
     <Fact>
@@ -23,6 +31,8 @@ Public Class LineTests
         Assert.Matches("Action=2&selMaterial=1&MaterialCode=M001&DocumentID=\d+&DocumentShopID=2&", browser.Url)
         Assert.Equal({"Coffee beans", "1.00", "350.00", "374.50"}, {browser.Text("lbMaterialName"), browser.Value("txtAmount"), browser.Value("txtPricePerUnit"), browser.Text("lbTotal")})
         Assert.Equal("2", browser.Selected("ddlVAT"))
+        ' A page opened with another Action hands it on to the search as it is.
+        Assert.StartsWith("SearchMaterials.aspx?Action=it%27s&", browser.Page("Action=it's").PostBack("btnSearchMaterial").WindowOpened)
     End Sub
 
     <Fact>

@@ -2,7 +2,7 @@
 Public Class PageTests
 
     <Fact>
-    Public Sub NotSignedInOrAParameterMissing_RedirectsToLogout()
+    Public Sub NotSignedInAParameterMissingOrAnotherStaffsID_RedirectsToLogout()
         Dim query As String = "LangID=2&StaffID=1&StaffRoleID=1&DocumentTypeID=25&TranferDocumentTypeID=3&InvenID=2"
         Assert.EndsWith("/logout.aspx", New Browser().Open("ReceiveFromTransferWithCostDocument.aspx?" & query, False).Url)
         Dim browser As Browser = Browser.SignedIn()
@@ -10,6 +10,7 @@ Public Class PageTests
             Assert.EndsWith("/logout.aspx", browser.Open("ReceiveFromTransferWithCostDocument.aspx?" & query.Replace(name & "=", "x="), False).Url)
             Assert.EndsWith("/logout.aspx", browser.Open("ReceiveFromTransferWithCostDocument.aspx?" & query.Replace(name & "=", name & "=a"), False).Url)
         Next
+        Assert.EndsWith("/logout.aspx", browser.Open("ReceiveFromTransferWithCostDocument.aspx?" & query.Replace("StaffID=1", "StaffID=2"), False).Url)
         Assert.Contains("Receive from transfer with cost", browser.Open("ReceiveFromTransferWithCostDocument.aspx?" & query).Html)
     End Sub
 
