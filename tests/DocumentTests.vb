@@ -1,4 +1,4 @@
-' Jobs 2, 3, 4, 8, 9 and 10: the document made from a transfer, found, saved, approved, cancelled and printed; then the rules they rest on.
+' The document made from a transfer, found, saved, approved, cancelled and printed; then the rules they rest on.
 Public Class DocumentTests
 
     <Fact>
@@ -102,7 +102,7 @@ Public Class DocumentTests
         Assert.Contains("<td>Grand total</td><td>1,029.00</td>", report)
     End Sub
 
-    ' The rules under these jobs, through the module as the page calls it.
+    ' The rules they rest on, through the module as the page calls it.
 
     <Fact>
     Public Sub NewDocumentFromTransfer_RefusesANotApprovedOrReceivedTransferUntilItsDocumentIsCancelled()

@@ -1,4 +1,4 @@
-' Jobs 5, 6 and 7: the lines of an issued document, added, edited and deleted through the edit row; then the rules they rest on.
+' The lines of an issued document, added, edited and deleted through the edit row; then the rules they rest on.
 Public Class LineTests
 
     <Fact>
@@ -75,7 +75,7 @@ Public Class LineTests
         Assert.Equal("280.00", browser.Text("lbGrandTotal"))
     End Sub
 
-    ' The rules under these jobs, through the module as the page calls it.
+    ' The rules they rest on, through the module as the page calls it.
     <Fact>
     Public Sub LineTotal_DiscountAsAmountOrPercent_VATAddedForTypeTwoOnly()
         Using objCnn As MySqlConnection = Connection()
@@ -91,7 +91,7 @@ Public Class LineTests
         Using objCnn As MySqlConnection = Connection()
             Dim objInv = NewModule(objCnn)
             Dim units = objInv.GetMaterialUnitNameForAddUpdateDocDetail(New Document_Data, -1, 3, False, 2)
-            Assert.Equal({"Piece 1.5 False", "Box 120 True"}, units.Select(Function(unit) unit.UnitLargeName & " " & CDec(unit.DefaultPrice).ToString("0.##") & " " & unit.IsDefault))
+            Assert.Equal({"Piece 1.5 False", "Box 120 True"}, units.Select(Function(unit) unit.UnitLargeName & " " & unit.DefaultPrice.ToString("0.##") & " " & unit.IsDefault))
             Assert.Empty(objInv.GetMaterialUnitNameForAddUpdateDocDetail(New Document_Data, -1, 0, False, 2))
         End Using
     End Sub

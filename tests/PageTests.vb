@@ -1,4 +1,4 @@
-' Job 1: opening the page.
+' Opening the page.
 Public Class PageTests
 
     <Fact>
