@@ -28,7 +28,6 @@ Partial Public Class Inventory_ReceiveFromTransferWithCostDocument
     Private objInv As POSInventoryPOROModule.POSInventoryPOROModule
     Dim InvC As CultureInfo
     Private InvId As Integer = 1 'per Head Office
-    Private toInvID As Integer = 0
     Private langID As Integer = 1
     Private staffID As Integer = 2
     Private staffRoleID As Integer = 2
@@ -198,7 +197,6 @@ Partial Public Class Inventory_ReceiveFromTransferWithCostDocument
 
     Sub SetLanguage()
         Try
-            Dim i As Integer = 0
             Dim xPath As String
             Dim LangFile As String = "Language02.xml"
             xPath = Request.PhysicalApplicationPath
@@ -257,14 +255,9 @@ Partial Public Class Inventory_ReceiveFromTransferWithCostDocument
     End Sub
 
     Sub ShowReport(ByVal objDocData As Document_Data, ByVal actionBy As Inventory_ReceiveFromTransferWithCostDocument.FocusControl)
-        Dim tmpCodeText As String = ""
-        Dim tmpDateText As String = ""
-        Dim tmpInventoryResult As String = ""
-
         Dim newRow As Integer = 0
         Dim SelDocDetailID As Integer = 0
         Dim tmpSpan As String = ""
-        Dim tmpShowList As String = ""
         Dim nAddMode As Boolean = False
         Dim findSelectedMaterial As Boolean = False
 
@@ -782,8 +775,6 @@ Partial Public Class Inventory_ReceiveFromTransferWithCostDocument
     End Sub
 
     Function ShopInfo(ByVal selShop As Integer) As String
-        Dim tmpText As String = ""
-        Dim tmpID As String = ""
         Dim tmpShopName As String = ""
         Dim objSource As New List(Of Shop_Data)
 
@@ -905,8 +896,6 @@ Partial Public Class Inventory_ReceiveFromTransferWithCostDocument
     Sub UnitName(ByVal docData As Document_Data, ByVal actionby As Inventory_ReceiveFromTransferWithCostDocument.FocusControl, ByVal editDocDetailID As Integer, ByVal materialID As Integer, ByVal selUnitID As Integer, ByVal ShopID As Integer)
 
         Dim objSource As New List(Of MaterialUnitForDocDetail_Data)
-        Dim tmpText As String = ""
-        Dim tmpUnit As String = ""
         Dim defaultPrice As Decimal
         Dim objItem As ListItem
         Dim unitSelectID As Integer = 0
@@ -1269,12 +1258,6 @@ Partial Public Class Inventory_ReceiveFromTransferWithCostDocument
             newDocumentDate = docData.DocumentDate
             CheckApproveDateDocument = False
         Else
-            If docData.DocumentDate = newDocumentDate Then
-                newDocumentDate = docData.DocumentDate
-            Else
-                newDocumentDate = newDocumentDate
-            End If
-
             CheckApproveDateDocument = True
         End If
     End Function
@@ -1325,7 +1308,6 @@ Partial Public Class Inventory_ReceiveFromTransferWithCostDocument
         Dim documentDate As New Date(Me.RdoDocs_DdlYear.SelectedValue, Me.RdoDocs_DdlMonth.SelectedValue, Me.RdoDocs_DdlDay.SelectedValue)
         Dim documentID As Integer = 0
         Dim documentShopID As Integer = 0
-        Dim myResponse(2) As String
 
         If Request.QueryString("Action") Is Nothing Or Request.QueryString("Action") = 1 Then
             documentID = hdfDocumentID.Value
