@@ -352,7 +352,7 @@ Partial Public Class Inventory_ReceiveFromTransferWithCostDocument
 
         End If
 
-        If objDocData.DocumentStatus >= 0 Then
+        If objDocData.DocumentStatus >= DocumentStatusType.Draf Then
             canModifyOnlyPrice = objDocData.DocumentTypeProperty.CanEditDocDetailOnlyAmount
         End If
 
@@ -502,7 +502,7 @@ Partial Public Class Inventory_ReceiveFromTransferWithCostDocument
         End If
 
 
-        If objDocData.DocumentStatus >= 1 Then 'Document Issue/approve/Owner Logistic/Postreceive/closed
+        If objDocData.DocumentStatus >= DocumentStatusType.Issued Then 'Document Issue/approve/Owner Logistic/Postreceive/closed
             Me.lbSubTotal.Text = objDocData.DocSummary.SubTotal.ToString(formatObject.CurrencyFormat, InvC)
             Me.lbDiscount.Text = objDocData.DocSummary.Discount.ToString(formatObject.CurrencyFormat, InvC)
             Me.lbNetPrice.Text = objDocData.DocSummary.NetPrice.ToString(formatObject.CurrencyFormat, InvC)
@@ -877,7 +877,7 @@ Partial Public Class Inventory_ReceiveFromTransferWithCostDocument
 
                 Me.btnPrint.Style.Add("display", "")
 
-            Case 2, 3, 4, 99 'Approved / Owner Logistic / Postreceive / Closed
+            Case DocumentStatusType.Approved, 3, 4, 99 'Approved / Owner Logistic / Postreceive / Closed
                 Me.btnCreateDocument.Disabled = False
                 Me.btnSeachDocument.Disabled = False
 
