@@ -149,8 +149,8 @@ Partial Public Class Inventory_ReceiveFromTransferWithCostDocument
                                 End If
                             Else
                                 Me.msgResponse.Text = msgAlert
-                                Dim foundName As Boolean
-                                Call CheckDocument(staffID, msgAlert, foundName, docData)
+                                Dim foundDocument As Boolean
+                                Call CheckDocument(staffID, msgAlert, foundDocument, docData)
                                 Call DisableButton(docData)
                                 Call ShowReport(docData, FocusControl.Initail)
                             End If
@@ -163,8 +163,8 @@ Partial Public Class Inventory_ReceiveFromTransferWithCostDocument
                                     Call ShowReport(docData, FocusControl.Initail)
                                 Else
                                     Me.msgResponse.Text = msgAlert
-                                    Dim foundName As Boolean
-                                    Call CheckDocument(staffID, msgAlert, foundName, docData)
+                                    Dim foundDocument As Boolean
+                                    Call CheckDocument(staffID, msgAlert, foundDocument, docData)
                                     Call DisableButton(docData)
                                     Call ShowReport(docData, FocusControl.Initail)
                                 End If
@@ -175,16 +175,16 @@ Partial Public Class Inventory_ReceiveFromTransferWithCostDocument
                                 Response.Redirect("ReceiveFromTransferWithCostDocument.aspx?Action=2&DocumentID=" & hdfDocumentID.Value & "&DocumentShopID=" & hdfDocumentShopID.Value & pms_url)
                             Else
                                 Me.msgResponse.Text = msgAlert
-                                Dim foundName As Boolean
-                                Call CheckDocument(staffID, msgAlert, foundName, docData)
+                                Dim foundDocument As Boolean
+                                Call CheckDocument(staffID, msgAlert, foundDocument, docData)
                                 Call DisableButton(docData)
                                 Call ShowReport(docData, FocusControl.Initail)
                             End If
                         End If
                     End If
                 Else
-                    Dim foundName As Boolean
-                    Call CheckDocument(staffID, msgAlert, foundName, docData)
+                    Dim foundDocument As Boolean
+                    Call CheckDocument(staffID, msgAlert, foundDocument, docData)
                     Call DisableButton(docData)
                     Call ShowReport(docData, FocusControl.Initail)
                 End If
@@ -258,7 +258,7 @@ Partial Public Class Inventory_ReceiveFromTransferWithCostDocument
         Dim newRow As Integer = 0
         Dim SelDocDetailID As Integer = 0
         Dim tmpSpan As String = ""
-        Dim nAddMode As Boolean = False
+        Dim isDiscountPercent As Boolean = False
         Dim findSelectedMaterial As Boolean = False
 
         Dim tmpMaterialCode As String = ""
@@ -274,7 +274,7 @@ Partial Public Class Inventory_ReceiveFromTransferWithCostDocument
         Dim selRowEdit As Integer = 0
 
         If Me.ddlDiscount.SelectedValue = 2 Then
-            nAddMode = True
+            isDiscountPercent = True
         End If
 
         'Show Header
@@ -402,7 +402,7 @@ Partial Public Class Inventory_ReceiveFromTransferWithCostDocument
                     ElseIf objDocData.DocDetailList(ndx).DiscountPercent > 0 Then
                         tmpDiscount = objDocData.DocDetailList(ndx).DiscountPercent
                         Me.ddlDiscount.SelectedValue = 2
-                        nAddMode = True
+                        isDiscountPercent = True
 
                     End If
 
@@ -561,11 +561,11 @@ Partial Public Class Inventory_ReceiveFromTransferWithCostDocument
                 Select Case actionBy
                     Case FocusControl.Amount, FocusControl.Price, FocusControl.Discount, FocusControl.VAT
                         tmpMaterialPrice = txtPricePerUnit.Text
-                        tmpMaterialNetPrice = objInv.CalculateMaterialTotalPrice(tmpMaterialAmount, tmpMaterialPrice, tmpDiscount, nAddMode, tmpVatType)
+                        tmpMaterialNetPrice = objInv.CalculateMaterialTotalPrice(tmpMaterialAmount, tmpMaterialPrice, tmpDiscount, isDiscountPercent, tmpVatType)
 
                     Case Else
                         txtPricePerUnit.Text = tmpMaterialPrice
-                        tmpMaterialNetPrice = objInv.CalculateMaterialTotalPrice(tmpMaterialAmount, tmpMaterialPrice, tmpDiscount, nAddMode, tmpVatType)
+                        tmpMaterialNetPrice = objInv.CalculateMaterialTotalPrice(tmpMaterialAmount, tmpMaterialPrice, tmpDiscount, isDiscountPercent, tmpVatType)
 
                 End Select
 
@@ -635,7 +635,7 @@ Partial Public Class Inventory_ReceiveFromTransferWithCostDocument
 
                     End If
 
-                    tmpMaterialNetPrice = objInv.CalculateMaterialTotalPrice(tmpMaterialAmount, tmpMaterialPrice, tmpDiscount, nAddMode, materialSelCode(0).MaterialTaxType)
+                    tmpMaterialNetPrice = objInv.CalculateMaterialTotalPrice(tmpMaterialAmount, tmpMaterialPrice, tmpDiscount, isDiscountPercent, materialSelCode(0).MaterialTaxType)
 
                     Me.lbTotal.Text = tmpMaterialNetPrice.ToString(formatObject.CurrencyFormat, InvC)
 
@@ -955,7 +955,7 @@ Partial Public Class Inventory_ReceiveFromTransferWithCostDocument
     Sub InitailMaterialInControl(ByVal actionBy As Inventory_ReceiveFromTransferWithCostDocument.FocusControl) 'Selection method Change
         Dim msgAlert As String = ""
         Dim findMaterial As List(Of ListMaterialDetail_Data)
-        Dim isAddMode As Boolean = False
+        Dim isDiscountPercent As Boolean = False
 
         Dim tmpAmount As Decimal = 0
 
@@ -965,7 +965,7 @@ Partial Public Class Inventory_ReceiveFromTransferWithCostDocument
 
 
         If Me.ddlDiscount.SelectedValue = 2 Then
-            isAddMode = True
+            isDiscountPercent = True
         End If
 
         If LoadNewDocument(Request.QueryString("DocumentShopID"), Request.QueryString("DocumentID"), Request.QueryString("OldDocumentShopID"), Request.QueryString("OldDocumentID"), msgAlert) Then
@@ -1001,7 +1001,7 @@ Partial Public Class Inventory_ReceiveFromTransferWithCostDocument
                     End If
 
                     Me.ddlVAT.SelectedValue = findMaterial(0).MaterialTaxType
-                    tmpNetPrice = objInv.CalculateMaterialTotalPrice(tmpAmount, tmpPrice, tmpDiscount, isAddMode, findMaterial(0).MaterialTaxType)
+                    tmpNetPrice = objInv.CalculateMaterialTotalPrice(tmpAmount, tmpPrice, tmpDiscount, isDiscountPercent, findMaterial(0).MaterialTaxType)
                     Me.lbTotal.Text = tmpNetPrice.ToString(formatObject.CurrencyFormat, InvC)
                 Else
                     'No Data
@@ -1024,8 +1024,8 @@ Partial Public Class Inventory_ReceiveFromTransferWithCostDocument
         Else
             'RedirectPage
             Me.msgResponse.Text = msgAlert
-            Dim liCheck As Boolean
-            Call CheckDocument(staffID, msgAlert, liCheck, docData)
+            Dim foundDocument As Boolean
+            Call CheckDocument(staffID, msgAlert, foundDocument, docData)
             Call DisableButton(docData)
             Call ShowReport(docData, FocusControl.Initail)
         End If
@@ -1042,10 +1042,10 @@ Partial Public Class Inventory_ReceiveFromTransferWithCostDocument
         Dim tmpDiscount As Decimal = 0
         Dim tmpNetPrice As Decimal = 0
 
-        Dim isAddMode As Boolean = False
+        Dim isDiscountPercent As Boolean = False
 
         If Me.ddlDiscount.SelectedValue = 2 Then
-            isAddMode = True
+            isDiscountPercent = True
         End If
 
         If Not updateRows Then
@@ -1090,7 +1090,7 @@ Partial Public Class Inventory_ReceiveFromTransferWithCostDocument
                         tmpDiscount = Me.txtDiscount.Text
                     End If
                     Me.ddlVAT.SelectedValue = findMaterial(0).MaterialTaxType
-                    tmpNetPrice = objInv.CalculateMaterialTotalPrice(tmpAmount, tmpPrice, tmpDiscount, isAddMode, findMaterial(0).MaterialTaxType)
+                    tmpNetPrice = objInv.CalculateMaterialTotalPrice(tmpAmount, tmpPrice, tmpDiscount, isDiscountPercent, findMaterial(0).MaterialTaxType)
                     Me.lbTotal.Text = tmpNetPrice.ToString(formatObject.CurrencyFormat, InvC)
                 Else
                     're set data in Screen
@@ -1133,8 +1133,8 @@ Partial Public Class Inventory_ReceiveFromTransferWithCostDocument
         Else
             'RedirectPage
             Me.msgResponse.Text = msgAlert
-            Dim liCheck As Boolean
-            Call CheckDocument(staffID, msgAlert, liCheck, docData)
+            Dim foundDocument As Boolean
+            Call CheckDocument(staffID, msgAlert, foundDocument, docData)
             Call DisableButton(docData)
             Call ShowReport(docData, FocusControl.Initail)
         End If
@@ -1326,8 +1326,8 @@ Partial Public Class Inventory_ReceiveFromTransferWithCostDocument
                 Response.Redirect("ReceiveFromTransferWithCostDocument.aspx?Action=2&DocumentID=" & hdfDocumentID.Value & "&DocumentShopID=" & hdfDocumentShopID.Value & pms_url)
             Else
                 Me.msgResponse.Text = msgAlert
-                Dim liCheck As Boolean
-                Call CheckDocument(staffID, msgAlert, liCheck, docData)
+                Dim foundDocument As Boolean
+                Call CheckDocument(staffID, msgAlert, foundDocument, docData)
                 Call DisableButton(docData)
                 Call ShowReport(docData, FocusControl.Initail)
             End If
@@ -1359,8 +1359,8 @@ Partial Public Class Inventory_ReceiveFromTransferWithCostDocument
                 Response.Redirect("../default.aspx?a=1" & "&LangID=" & langID & "&StaffID=" & staffID & "&StaffRoleID=" & staffRoleID & "&InvenID=" & Request.QueryString("InvenID"))
             Else
                 Me.msgResponse.Text = msgAlert
-                Dim liCheck As Boolean
-                Call CheckDocument(staffID, msgAlert, liCheck, docData)
+                Dim foundDocument As Boolean
+                Call CheckDocument(staffID, msgAlert, foundDocument, docData)
                 Call DisableButton(docData)
                 Call ShowReport(docData, FocusControl.Initail)
             End If
